@@ -152,6 +152,8 @@ Public Class Form1
 
         ' Selecting LED0 at load means SelectedIndex starts at 0, not -1.
         ComboBox_LED.SelectedIndex = 0
+
+        myNorraren.MyDeviceManagement.RegisterForDeviceNotifications(Handle)
     End Sub
 
     Public Shared Sub DisplayException(ByVal moduleName As String, ByVal e As Exception)
