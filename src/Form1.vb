@@ -41,7 +41,7 @@ Public Class Form1
         End Try
     End Sub
 
-    Private Sub Button_Close(sender As Object, e As EventArgs) Handles ButtonQuit.Click
+    Private Sub ButtonQuit_Click(sender As Object, e As EventArgs) Handles ButtonQuit.Click
         ' The device is closed before the form closes.
         myNorraren.CloseDevice()
         Me.Close()
@@ -64,7 +64,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub Button_LED0_OFF_Click(sender As Object, e As EventArgs) Handles Button_LED_OFF.Click
+    Private Sub Button_LED_OFF_Click(sender As Object, e As EventArgs) Handles Button_LED_OFF.Click
         Try
             If IsOpen() = False Then Exit Sub
 
