@@ -192,13 +192,13 @@ Public Class Form1
                 If myNorraren.MyDeviceManagement.DeviceNameMatch(m, myNorraren.DeviceName) Then
 
 
-                    MessageBox.Show(("Device has been attached."), "Message", MessageBoxButtons.OK)
+                    MessageBox.Show("Device has been attached.", "Message", MessageBoxButtons.OK)
                 End If
             ElseIf (m.WParam.ToInt32() = Norraren.DBT_DEVICEREMOVECOMPLETE) Then
                 If myNorraren.MyDeviceManagement.DeviceNameMatch(m, myNorraren.DeviceName) Then
 
 
-                    MessageBox.Show(("Device has been removed."), "Message", MessageBoxButtons.OK)
+                    MessageBox.Show("Device has been removed.", "Message", MessageBoxButtons.OK)
                     ' On removal the device is closed and the button reset to "Open", but the name
                     ' and info labels keep their last text.
                     myNorraren.CloseDevice()
