@@ -36,7 +36,7 @@ static const struct { const char *path; uint16_t vendorID, productID; } devices[
     {"\\\\?\\hid#vid_1234&pid_0001#7&1c2e5a3&0&0000#{4d1e55b2-f16f-11cf-88cb-001111000030}", 0x1234, 0x0001},
     {"\\\\?\\hid#vid_2047&pid_0301#7&2b8d41f&0&0000#{4d1e55b2-f16f-11cf-88cb-001111000030}", 0x2047, 0x0301},
 };
-#define DEVICE_COUNT 2
+#define DEVICE_COUNT (int)(sizeof devices / sizeof *devices)
 #define BOARD 1
 
 /* The device info sets: none present for another class, all for the HID class. */
